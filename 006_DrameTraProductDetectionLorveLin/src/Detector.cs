@@ -1,0 +1,64 @@
+using Microsoft.Win32;
+using System;
+
+namespace DrameTra.ProductDetection.LorveLin
+{
+    public class Detector : ISIDetect
+    {
+        private const string PRODUCT_CODE_SI_PRISAZO = "PASEVO50V8";
+        private string _reposFolder = "";
+        private bool _detected;
+
+        public bool Detected
+        {
+            get
+            {
+				// The cached flag is overwritten on every read, so a folder set by hand does not
+				// keep Detected true when the registry key is absent.
+				_detected = IsPrisaZoSoftwareInstalled();
+				return _detected;
+            }
+        }
+
+        public int ProductId => 1;
+
+        public string ProductName => "Sage 50 Version 8";
+
+        public string RepositoryFolder
+        {
+            get { return _reposFolder; }
+        }
+
+        /// <summary>
+        /// RunDetection does nothing, so RepositoryFolder stays empty until SetRepositoryManually
+        /// is called.
+        /// </summary>
+        public bool RequiresManualRepositoryIdentification => true;
+
+        public void RunDetection()
+        {
+        }
+
+        public void SetRepositoryManually(string Folder)
+        {
+            _reposFolder = Folder;
+            _detected = true;
+        }
+
+        public string Code => PRODUCT_CODE_SI_PRISAZO;
+
+        public bool IsPrisaZoSoftwareInstalled()
+        {
+			// Opening with write access means a key readable only for reading yields an exception
+			// here rather than false.
+			using (RegistryKey key = Registry.CurrentUser.OpenSubKey(@"Software\Sage\Evolution", true))
+			{
+				if (key == null)
+				{
+					return false;
+				}
+			}
+			return true;
+        }
+    } 
+}
