@@ -1,4 +1,4 @@
-using DrameTra.BaseObjects;
+using DrameTra.ReportLibrary.BaseObjects;
 
 namespace DrameTra.ReportLibrary
 {

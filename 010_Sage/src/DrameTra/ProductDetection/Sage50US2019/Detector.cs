@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using DrameTra.ProductDetection.Common;
 using System.IO;
 using Sage.Sage50US2019.Discovery;
 using System.Text;

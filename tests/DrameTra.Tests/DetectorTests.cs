@@ -1,0 +1,97 @@
+extern alias RalviZo;
+extern alias Sage100;
+using System;
+using System.ComponentModel;
+using System.IO;
+using DrameTra.ProductDetection;
+using Microsoft.Win32;
+using Sage.Sage50US2019.Discovery;
+using Xunit;
+
+namespace DrameTra.Tests
+{
+    public class DetectorTests
+    {
+        [Fact]
+        public void IntegrationSdkIsAlwaysThereAndTakesNoManualFolder()
+        {
+            ISIDetect d = new DrameTra.ProductDetection.IntegrationSDK.Detector();
+            d.RunDetection();
+            Assert.True(d.Detected);
+            Assert.Equal("SISDK76", d.Code);
+            Assert.EndsWith("SampleBIMetadata\\", d.RepositoryFolder);
+            Assert.Throws<NotSupportedException>(() => d.SetRepositoryManually("x"));
+        }
+
+        [Theory]
+        [InlineData(typeof(DrameTra.ProductDetection.LorveLin.Detector), @"Software\Sage\Evolution", "PASEVO50V8")]
+        [InlineData(typeof(DrameTra.ProductDetection.PrisaZo.Detector), @"Software\Softline\Evolution", "PASEVO")]
+        public void ManualRepositoryProductsFollowTheirRegistryKey(Type detector, string key, string code)
+        {
+            using (var m = new Machine())
+            {
+                var d = (ISIDetect)Activator.CreateInstance(detector);
+                Machine.RemoveKey(Registry.CurrentUser, key);
+                d.SetRepositoryManually("/repo");
+                Assert.False(d.Detected);
+
+                m.Key(Registry.CurrentUser, key).Close();
+                d.RunDetection();
+                Assert.True(d.Detected);
+                Assert.True(d.RequiresManualRepositoryIdentification);
+                Assert.Equal("/repo", d.RepositoryFolder);
+                Assert.Equal(code, d.Code);
+            }
+        }
+
+        [Fact]
+        public void RalviZoReadsTheRepositoryFromTheSettingsIni()
+        {
+            using (var m = new Machine())
+            {
+                string settings = m.Folder(Machine.CommonAppData + "/SageEvdavia");
+                string repo = m.Folder();
+                var d = new RalviZo::DrameTra.ProductDetection.RalviZo.Detector();
+                d.RunDetection();
+                Assert.False(d.Detected);
+                Assert.Null(d.RepositoryFolder);
+
+                m.File(settings + "/DrameTraReporting/Config.ini", "[Repository]\nPath=" + repo + "\n");
+                m.Key(Registry.LocalMachine, @"Software\Sage\RalviZoIntelligence").SetValue("SelectedLocation", "2");
+                d.RunDetection();
+                Assert.True(d.Detected);
+                Assert.Equal(repo, d.RepositoryFolder);
+                Assert.Equal("S100CONCND", d.Code);
+                Assert.Contains("Canadian", d.ProductName);
+
+                m.File(settings + "/DrameTraReporting/Config.ini", "[Repository]\nPath=" + repo + "/gone\n");
+                Assert.Throws<Win32Exception>(() => d.RunDetection());
+            }
+        }
+
+        [Fact]
+        public void Sage100ReadsConfigIniAndNamesTheVersion()
+        {
+            using (var m = new Machine())
+            {
+                string sage = m.Folder(Machine.CommonAppData + "/Sage Software");
+                string repo = m.Folder();
+                string ini = m.File(sage + "/SageMASIntelligence52/config.ini", "[Repository]\nPath=" + repo + "\n");
+                m.Key(Registry.CurrentUser, @"Software\Sage Software\MAS 90 Business Desktop\Settings").SetValue("Version", "5.40.1");
+
+                var missingSvd = new Sage100::SI.Sage100v50Detector.Detector();
+                Assert.Throws<Exception>(() => missingSvd.RunDetection());
+                Assert.False(missingSvd.Detected);
+
+                m.File(repo + "/evdavia.svd");
+                var d = new Sage100::SI.Sage100v50Detector.Detector();
+                d.RunDetection();
+                Assert.True(d.Detected);
+                Assert.Equal(repo, d.RepositoryFolder);
+                Assert.Equal("Sage 100 ERP 2017", d.ProductName);
+                d.SetRepositoryManually("/other");
+                Assert.Equal("/other", d.RepositoryFolder);
+            }
+        }
+    }
+}
