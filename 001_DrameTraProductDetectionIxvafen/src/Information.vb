@@ -2,10 +2,9 @@ Public Class Information
     Public ReadOnly Property GetAccpacSharedDataLocation As String
         Get
             Try
-                ' Passing True makes an unregistered ProgID throw, and the Catch below turns
+                ' An unregistered ProgID makes CreateObject throw, and the Catch below turns
                 ' that into an empty string.
-                Dim type = System.Type.GetTypeFromProgID("SAI_BRIDGE_HELPER.CHelper", True)
-                Dim obj As Object = System.Activator.CreateInstance(type)
+                Dim obj As Object = CreateObject("SAI_BRIDGE_HELPER.CHelper")
                 ' This is a late-bound call on Object, which needs Option Strict Off.
                 GetAccpacSharedDataLocation = obj.GetAccpacSharedDataLocation(True)
                 obj = Nothing
@@ -61,8 +60,7 @@ Public Class Information
     ''' Nothing is caught here, so a missing helper or a failing call reaches the caller.
     ''' </summary>
     Public Function IsAccpacUserAccpacAuthorisedForModule(AccpacUserID As String, AccpacSecurityResourceID As String, ThrowErrors As Boolean, MsgBoxErrors As Boolean) As Boolean
-        Dim type = System.Type.GetTypeFromProgID("SAI_BRIDGE_HELPER.CHelper", True)
-        Dim obj As Object = System.Activator.CreateInstance(type)
+        Dim obj As Object = CreateObject("SAI_BRIDGE_HELPER.CHelper")
         IsAccpacUserAccpacAuthorisedForModule = obj.IsAccpacUserAccpacAuthorisedForModule(AccpacUserID, AccpacSecurityResourceID, ThrowErrors, MsgBoxErrors)
         obj = Nothing
     End Function
@@ -71,8 +69,7 @@ Public Class Information
     ''' Each read creates a new helper instance, and errors are not caught.
     ''' </summary>
     Private Function GetBridgeHelperBool(propertyName As String) As Boolean
-        Dim type = System.Type.GetTypeFromProgID("SAI_BRIDGE_HELPER.CHelper", True)
-        Dim obj As Object = System.Activator.CreateInstance(type)
+        Dim obj As Object = CreateObject("SAI_BRIDGE_HELPER.CHelper")
         ' The property is looked up by name at run time, so a misspelt name fails only when it
         ' is read.
         GetBridgeHelperBool = CBool(CallByName(obj, propertyName, CallType.Get))
@@ -80,8 +77,7 @@ Public Class Information
     End Function
 
     Private Function GetBridgeHelperInt(propertyName As String) As Long
-        Dim type = System.Type.GetTypeFromProgID("SAI_BRIDGE_HELPER.CHelper", True)
-        Dim obj As Object = System.Activator.CreateInstance(type)
+        Dim obj As Object = CreateObject("SAI_BRIDGE_HELPER.CHelper")
         ' CInt narrows to Int32 before the value widens to Long, so a count outside the Int32
         ' range throws OverflowException.
         GetBridgeHelperInt = CInt(CallByName(obj, propertyName, CallType.Get))

@@ -1,5 +1,8 @@
 extern alias RalviZo;
 extern alias Sage100;
+extern alias ElsaRex;
+extern alias SyroRia;
+extern alias ElsaRexV18;
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -14,6 +17,9 @@ namespace DrameTra.Tests
         {
             yield return new object[] { typeof(RalviZo::Ini.IniFile) };
             yield return new object[] { typeof(Sage100::Ini.IniFile) };
+            yield return new object[] { typeof(ElsaRex::Ini.IniFile) };
+            yield return new object[] { typeof(SyroRia::Ini.IniFile) };
+            yield return new object[] { typeof(ElsaRexV18::Ini.IniFile) };
         }
 
         [Theory]

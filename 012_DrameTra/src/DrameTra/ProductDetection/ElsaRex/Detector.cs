@@ -79,6 +79,11 @@ namespace DrameTra.ProductDetection.ElsaRex
             string tmpRepo = RepositoryFolder;
         }
 
+        public void SetRepositoryManually(string Folder)
+        {
+            throw new System.NotSupportedException();
+        }
+
         #endregion
 
         #region ISIMetadata Members

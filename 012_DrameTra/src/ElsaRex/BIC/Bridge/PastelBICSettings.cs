@@ -1,5 +1,5 @@
 using System;
-using ElsaRex.BIC.Helper.COMWrapper;
+using ElsaRex.BIC.Helper.COMWrapper18;
 using System.IO;
 using System.Reflection;
 using System.Security.Principal;

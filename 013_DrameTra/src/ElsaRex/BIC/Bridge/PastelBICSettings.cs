@@ -93,8 +93,8 @@ namespace ElsaRex.BIC.Bridge
             if (!_initialised)
             {
                 
-                ElsaRex.BIC.Helper.COMWrapper17.PastelBICHelper _helper = null;
-                _helper = new ElsaRex.BIC.Helper.COMWrapper17.PastelBICHelper();
+                ElsaRex.BIC.Helper.COMWrapper18.PastelBICHelper _helper = null;
+                _helper = new ElsaRex.BIC.Helper.COMWrapper18.PastelBICHelper();
 
 
                 // The Express executable is checked first, so if both executables are present the
