@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using System.IO;
-using DrameTra.ReportDistributor.Objects;
 using System.Linq;
 using Evdavia.NET;
 using System.Diagnostics.Eventing.Reader;
@@ -478,8 +477,8 @@ namespace DrameTra.ReportDistributor
                 string strConn = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source={0};Jet OLEDB:Database Password={1}";
                 strConn = string.Format(strConn, RepositoryFile,"<repository-password>");
                 DrameTra.Data.Access access = new DrameTra.Data.Access(strConn);
-                access.DataAccessInternalTechnique = DrameTra.Data.eDataAccessInternalTechnique.OleDbDataReader;
-                List<List<Object>> results = access.RetrieveDataWithDataReader("SELECT id, name FROM report", "", null);
+                access.DataAccessInternalTechnique = DrameTra.Data.eDataAccessInternalTechnique.eUseOLEDB;
+                List<Object> results = access.RetrieveDataWithDataReader("SELECT id, name FROM report", "", null);
 
                 foreach (List<Object> row in results)
                 {

@@ -48,7 +48,7 @@ namespace DrameTra.RestClient
             _client.DefaultRequestHeaders.Authorization = new AuthenticationHeaderValue("Bearer", cfgDeployedEnv.BearerToken());
         }
 
-        public JsonReader(string url, string authorizationToken, int timeOutThreshold)
+        public JsonReader(string url, string authorizationToken, int timeOutThreshold = 1)
         {
             _url = url;
             _client = new HttpClient();

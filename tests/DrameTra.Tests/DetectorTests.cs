@@ -93,5 +93,28 @@ namespace DrameTra.Tests
                 Assert.Equal("/other", d.RepositoryFolder);
             }
         }
+    
+        [Theory]
+        [InlineData(typeof(Sage100::DrameTra.ProductDetection.Sage500.Detector), "/Sage Software/Sage500Intelligence", "SAGE500", "Sage 500")]
+        [InlineData(typeof(Sage100::DrameTra.ProductDetection.SageX3.Detector), "/Sage/SageX3Intelligence", "SAGEX3", "Sage X3")]
+        public void ConfigIniProductsReadTheirOwnFolder(Type detector, string folder, string code, string name)
+        {
+            using (var m = new Machine())
+            {
+                var d = (ISIDetect)Activator.CreateInstance(detector);
+                d.RunDetection();
+                Assert.False(d.Detected);
+
+                string repo = m.Folder();
+                m.File(repo + "/evdavia.svd");
+                m.Folder(Machine.CommonAppData + folder);
+                m.File(Machine.CommonAppData + folder + "/config.ini", "[Repository]\nPath=" + repo + "\n");
+                d.RunDetection();
+                Assert.True(d.Detected);
+                Assert.Equal(repo, d.RepositoryFolder);
+                Assert.Equal(code, d.Code);
+                Assert.Equal(name, d.ProductName);
+            }
+        }
     }
 }

@@ -16,24 +16,27 @@ namespace DrameTra.Tests
     {
         public static IEnumerable<object[]> Detectors()
         {
-            yield return new object[] { typeof(ElsaRex::DrameTra.ProductDetection.ElsaRex.Detector), typeof(ElsaRex::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV14" };
-            yield return new object[] { typeof(SyroRia::DrameTra.ProductDetection.SyroRia.Detector), typeof(SyroRia::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV17" };
-            yield return new object[] { typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV18.Detector), typeof(ElsaRexV18::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV17" };
+            yield return new object[] { typeof(ElsaRex::DrameTra.ProductDetection.ElsaRex.Detector), typeof(ElsaRex::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV14", null };
+            yield return new object[] { typeof(SyroRia::DrameTra.ProductDetection.SyroRia.Detector), typeof(SyroRia::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV17", null };
+            yield return new object[] { typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV18.Detector), typeof(ElsaRexV18::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV17", typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV19.Detector) };
         }
 
         static object Setting(Type settings, string name) => settings.GetProperty(name).GetValue(null);
 
         [Theory]
         [MemberData(nameof(Detectors))]
-        public void DetectsThroughTheBicServerAndCachesItsAnswers(Type detector, Type settings, string code)
+        public void DetectsThroughTheBicServerAndCachesItsAnswers(Type detector, Type settings, string code, Type sameSettingsDetector)
         {
             using (var m = new Machine())
             {
                 string folder = m.Folder();
                 Environment.SetEnvironmentVariable("PASTEL_BIC_SERVER_FOLDER", null);
                 var d = (ISIDetect)Activator.CreateInstance(detector);
+                var sibling = sameSettingsDetector == null ? null : (ISIDetect)Activator.CreateInstance(sameSettingsDetector);
                 d.RunDetection();
+                sibling?.RunDetection();
                 Assert.False(d.Detected);
+                Assert.False(sibling?.Detected ?? false);
                 Assert.Null(d.RepositoryFolder);
                 Assert.False((bool)Setting(settings, "IsPastelInstalled"));
 
@@ -42,6 +45,14 @@ namespace DrameTra.Tests
                 Assert.True(d.Detected);
                 Assert.Equal(folder, d.RepositoryFolder);
                 Assert.Equal(code, d.Code);
+                if (sibling != null)
+                {
+                    sibling.RunDetection();
+                    Assert.True(sibling.Detected);
+                    Assert.Equal(folder, sibling.RepositoryFolder);
+                    Assert.Equal("PASPRTV19", sibling.Code);
+                    Assert.Equal("ElsaRex Partner V19", sibling.ProductName);
+                }
                 Assert.False(d.RequiresManualRepositoryIdentification);
                 Assert.False((bool)Setting(settings, "BICStandardRegistered"));
                 Assert.False((bool)Setting(settings, "BICAdvancedRegistered"));
@@ -54,7 +65,7 @@ namespace DrameTra.Tests
 
         [Theory]
         [MemberData(nameof(Detectors))]
-        public void ExecutableChecksLookBesideTheAssemblyAndRootIsAdministrator(Type detector, Type settings, string code)
+        public void ExecutableChecksLookBesideTheAssemblyAndRootIsAdministrator(Type detector, Type settings, string code, Type sameSettingsDetector)
         {
             Assert.False((bool)settings.GetMethod("PastelXPressEXEExists").Invoke(null, null));
             Assert.False((bool)settings.GetMethod("PastelPartnerEXEExists").Invoke(null, null));

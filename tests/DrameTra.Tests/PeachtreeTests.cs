@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using DrameTra.ProductDetection;
 using Sage.Sage50US2019.Discovery;
 using Xunit;
 
@@ -85,6 +86,43 @@ namespace DrameTra.Tests
             Assert.True(d.Detected);
             Assert.Equal(data + @"\Busint\PCW\", d.RepositoryFolder);
             Assert.True(File.Exists(d.RepositoryFolder + "evdavia.svd"));
+        }
+    
+        [Fact]
+        public void Sage50Us2017TakesTheIniOf2017()
+        {
+            string data = _m.Folder();
+            _m.File(data + "/Busint/PCW/evdavia.svd");
+            WriteIni(_m, _iniFolder, "Peachtree270.ini", "2019", data);
+            ISIDetect d = new DrameTra.ProductDetection.Sage50US2017.Detector();
+            d.RunDetection();
+            Assert.False(d.Detected);
+
+            string data2017 = _m.Folder();
+            _m.File(data2017 + "/Busint/PCW/evdavia.svd");
+            WriteIni(_m, _iniFolder, "Peachtree240.ini", "2017", data2017);
+            DetectSage50.ResetIniInfo();
+            d.RunDetection();
+            Assert.True(d.Detected);
+            Assert.Equal(data2017 + @"\Busint\PCW\", d.RepositoryFolder);
+            Assert.Equal("SG50US2017", d.Code);
+            Assert.Equal("Sage 50 US 2017", d.ProductName);
+        }
+
+        [Fact]
+        public void Sage50UsIsDetectedByAnyIniAndNamedByHand()
+        {
+            ISIDetect d = new DrameTra.ProductDetection.Sage50US.Detector();
+            d.RunDetection();
+            Assert.False(d.Detected);
+
+            WriteIni(_m, _iniFolder, "Peachtree270.ini", "2019", "/data/2019");
+            DetectSage50.ResetIniInfo();
+            Assert.True(d.Detected);
+            Assert.True(d.RequiresManualRepositoryIdentification);
+            d.SetRepositoryManually("/repo");
+            Assert.Equal("/repo", d.RepositoryFolder);
+            Assert.Equal("SG50US", d.Code);
         }
     }
 }

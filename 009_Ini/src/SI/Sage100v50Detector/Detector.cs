@@ -70,7 +70,7 @@ namespace SI.Sage100v50Detector
 		/// <summary>
 		/// Gets the path of the repository from the configuration ini file.
 		/// </summary>
-		private void GetRepositoryPathFromConfigINI(string ConfigFile)
+		protected void GetRepositoryPathFromConfigINI(string ConfigFile)
 		{
 			string dir = "";
 			string file = "";

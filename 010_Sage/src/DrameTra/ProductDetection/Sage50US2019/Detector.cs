@@ -63,7 +63,7 @@ namespace DrameTra.ProductDetection.Sage50US2019
             var detect = new DetectSage50();
             // Ini files are read once per process and cached statically; later runs see the same
             // result unless DetectSage50.ResetIniInfo is called.
-            var peachInfo = detect.GetNewestPeachtreeIni();
+            var peachInfo = SelectPeachtreeIni(detect);
 
             if (null == peachInfo)
             {
@@ -110,6 +110,14 @@ namespace DrameTra.ProductDetection.Sage50US2019
                 }
                 return null;
             }
+        }
+
+        /// <summary>
+        /// The Peachtree ini whose installation this detector looks in: the newest one.
+        /// </summary>
+        protected virtual PeachtreeIniInfo SelectPeachtreeIni(DetectSage50 detect)
+        {
+            return detect.GetNewestPeachtreeIni();
         }
 
         public int ProductId
