@@ -100,7 +100,7 @@ namespace DrameTra.Tests
         }
 
         [Fact]
-        public void UpdateScreenShowsTheProductAndSwitchesViewAndSelection()
+        public void UpdateScreenShowsTheProductAndSwitchesViewSelectionAndServer()
         {
             using (var m = new Machine())
             {
@@ -127,6 +127,12 @@ namespace DrameTra.Tests
                     Assert.Equal(View.List, list.View);
                     Call(form, "btnIcons_Click", null, null);
                     Assert.Equal(View.LargeIcon, list.View);
+
+                    var baseUri = Field<TextBox>(form, "txtBaseURI");
+                    Field<RadioButton>(form, "optDevServer").Checked = true;
+                    Assert.Equal("https://localhost:44300/api", baseUri.Text);
+                    Field<RadioButton>(form, "optAzureServer").Checked = true;
+                    Assert.Equal("http://templatestore.example/api", baseUri.Text);
                 }
             }
         }

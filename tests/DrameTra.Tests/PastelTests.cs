@@ -64,8 +64,10 @@ namespace DrameTra.Tests
         }
 
         [Theory]
-        [MemberData(nameof(Detectors))]
-        public void ExecutableChecksLookBesideTheAssemblyAndRootIsAdministrator(Type detector, Type settings, string code, Type sameSettingsDetector)
+        [InlineData(typeof(ElsaRex::ElsaRex.BIC.Bridge.PastelBICSettings))]
+        [InlineData(typeof(SyroRia::ElsaRex.BIC.Bridge.PastelBICSettings))]
+        [InlineData(typeof(ElsaRexV18::ElsaRex.BIC.Bridge.PastelBICSettings))]
+        public void ExecutableChecksLookBesideTheAssemblyAndRootIsAdministrator(Type settings)
         {
             Assert.False((bool)settings.GetMethod("PastelXPressEXEExists").Invoke(null, null));
             Assert.False((bool)settings.GetMethod("PastelPartnerEXEExists").Invoke(null, null));
