@@ -83,7 +83,10 @@ namespace DrameTra.Data
 
                 if (parameterName != "")
                 {
-                    cmd.Parameters.Add(new SqlParameter(parameterName, parameterValue));
+                    if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
+                        cmd.Parameters.Add(new System.Data.OleDb.OleDbParameter(parameterName, parameterValue));
+                    else
+                        cmd.Parameters.Add(new SqlParameter(parameterName, parameterValue));
                 }
 
                 object v = cmd.ExecuteScalar();
@@ -182,7 +185,10 @@ namespace DrameTra.Data
 
                     if (parameterName != "")
                     {
-                        ic.Parameters.Add(new SqlParameter(parameterName, parameterValue));
+                        if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
+                            ic.Parameters.Add(new System.Data.OleDb.OleDbParameter(parameterName, parameterValue));
+                        else
+                            ic.Parameters.Add(new SqlParameter(parameterName, parameterValue));
                     }
 
                     IDataReader rd = null;
@@ -319,7 +325,10 @@ namespace DrameTra.Data
                     int i = 0;
                     foreach (string f in fields)
                     {
-                        cmd.Parameters.Add(new SqlParameter(f, values[i]));
+                        if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
+                            cmd.Parameters.Add(new System.Data.OleDb.OleDbParameter(f, values[i]));
+                        else
+                            cmd.Parameters.Add(new SqlParameter(f, values[i]));
                         i++;
                     }
 
@@ -361,8 +370,14 @@ namespace DrameTra.Data
                             {
                                 FileStream outputFileStream = new FileStream(outputFile, FileMode.OpenOrCreate);
 
-                                fs.CopyTo(outputFileStream);
-                                outputFileStream.Close();
+                                try
+                                {
+                                    fs.CopyTo(outputFileStream);
+                                }
+                                finally
+                                {
+                                    outputFileStream.Close();
+                                }
                                 outputFileStream = null;
 
                                 stream = new SelfDisposingFileStream(outputFile);
@@ -450,6 +465,7 @@ namespace DrameTra.Data
             logtxt += Environment.NewLine;
 
             string strLogFilePath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\\SILogs\\DataErrorLog.txt";
+            Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\\SILogs");
 
             File.AppendAllText(strLogFilePath, logtxt);
         }

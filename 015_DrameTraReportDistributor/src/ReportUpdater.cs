@@ -177,7 +177,7 @@ namespace DrameTra.ReportDistributor
                     // The returned name is not used here; the call runs first so a report name
                     // that resolves outside the download folder throws before anything is fetched.
                     GetDownloadFileName(SIDownloadPath, i.ImportFile.Name);
-                    Status(string.Format("Downloading: {0}", i.ImportFile.Name));
+                    if (Status != null) Status(string.Format("Downloading: {0}", i.ImportFile.Name));
                     var t = or.RetrieveReportFromServer(Convert.ToInt32(i.ImportFile.ID), i.ImportFile.Name, SIDownloadPath);
                     t.ConfigureAwait(false);
                     // Downloads are awaited one at a time, so at most one request is in flight and
@@ -214,7 +214,7 @@ namespace DrameTra.ReportDistributor
                     try
                     {
                         z = z + 1;
-                        Status(string.Format("Downloading: {0}", z.ToString()));
+                        if (Status != null) Status(string.Format("Downloading: {0}", z.ToString()));
                     }
                     catch (Exception e)
                     {

@@ -306,7 +306,12 @@ namespace DrameTra.ReportDistributor
                         upd.Action = eReportUpdateAction.eNoActionRequired;
                 }
                 // These handlers are attached only for a download run. Listing reports only HTTP
-                // events through the handlers attached in ShowUpdates.
+                // events through the handlers attached in ShowUpdates. They are taken off first, so
+                // a second run on the same updater does not attach them twice.
+                _updater.Status -= _updater_Status;
+                _updater.Progress -= _updater_Progress;
+                _updater.Started -= _updater_Started;
+                _updater.Complete -= _updater_Complete;
                 _updater.Status += _updater_Status;
                 _updater.Progress += _updater_Progress;
                 _updater.Started += _updater_Started;

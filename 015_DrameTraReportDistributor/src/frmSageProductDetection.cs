@@ -145,8 +145,8 @@ namespace DrameTra.ReportDistributor
                 // Hidden while the modal report update screen is open, then closed once it
                 // returns.
                 Hide();
-                var frmReportUpdate = new frmReportUpdate(detectedProduct);
-                frmReportUpdate.ShowDialog();
+                using (var frmReportUpdate = new frmReportUpdate(detectedProduct))
+                    frmReportUpdate.ShowDialog();
                 Close();
             }
             else

@@ -31,9 +31,8 @@ namespace DrameTra.ReportDistributor
             // forward what that reader reports.
             jsonReader.HttpMsg += new JsonReader.HttpResponseReceived(jsonReader_HttpMsg);
             jsonReader.HttpActionStarted += new JsonReader.HttpActionInitiated(jsonReader_HttpActionStarted);
-            // The JSON is built by concatenation, so a quote or backslash in the name or code ends
-            // up in the body unescaped.
-            string PostData = "{\"Name\" : \"" + ProductName + "\", \"Code\" : \"" + Code + "\"}";
+            // The serializer escapes a quote or backslash in the name or code.
+            string PostData = Newtonsoft.Json.JsonConvert.SerializeObject(new { Name = ProductName, Code = Code });
             // The returned value is whatever the service sends back for the new object, handed to
             // the caller unchanged.
             Newtonsoft.Json.Linq.JValue Id = await jsonReader.CreateJSONObjectAsync(PostData);
@@ -50,10 +49,9 @@ namespace DrameTra.ReportDistributor
             jsonReader.HttpMsg += new JsonReader.HttpResponseReceived(jsonReader_HttpMsg);
             jsonReader.HttpActionStarted += new JsonReader.HttpActionInitiated(jsonReader_HttpActionStarted);
             // The ids are sent as quoted strings, e.g. ProductId 7 becomes "7", not the number 7.
-            string PostData = "{\"ProductId\" : \"" + ProductId.ToString()
-                                + "\", \"TemplateId\" : \"" + TemplateId.ToString()
-                                + "\", \"TargetConnectionName\" : \"" + TargetConnectionName
-                                + "\", \"TargetReportManagerFolder\" : \"" + TargetReportManagerFolder + "\"}";
+            string PostData = Newtonsoft.Json.JsonConvert.SerializeObject(new { ProductId = ProductId.ToString(),
+                                TemplateId = TemplateId.ToString(), TargetConnectionName = TargetConnectionName,
+                                TargetReportManagerFolder = TargetReportManagerFolder });
             Newtonsoft.Json.Linq.JValue Id = await jsonReader.CreateJSONObjectAsync(PostData);
 
             return Id;

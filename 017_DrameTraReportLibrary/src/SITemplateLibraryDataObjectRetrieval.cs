@@ -46,9 +46,9 @@ namespace DrameTra.ReportLibrary
             Access ac = new Access(connectionString);
             ac.InsertRecord("pl_td_targetproduct", new string[] { "name", "code" }, new string[] { ProductName, ProductCode });
 
-            // The new id is read back as the largest id in the table, not the identity of this
-            // insert, so two concurrent CreateProduct calls can both get the same, later id.
-            string productId = ac.GetScalarValue("SELECT MAX(id) FROM pl_td_targetproduct");
+            // The new id is read back as the largest id among the products with this code, so a
+            // product that another caller creates at the same time is not taken for this one.
+            string productId = ac.GetScalarValue("SELECT MAX(id) FROM pl_td_targetproduct WHERE code = @code", "@code", ProductCode);
             // Convert.ToInt32 returns 0 for a null string, so an empty result from the MAX query
             // yields 0 rather than throwing.
             return Convert.ToInt32(productId);
@@ -248,9 +248,8 @@ namespace DrameTra.ReportLibrary
         public int GetTemplateDownloadCount(string id)
         {
             Access ac = new Access(connectionString);
-            // Counts download rows whose own id equals the argument, not rows whose template_id
-            // does, so the result is 0 or 1 for each download row id.
-            string downloadcount = ac.GetScalarValue("SELECT COUNT(*) FROM [pl_td_template_push_downloads] WHERE id = @id", "id", id);
+            // Counts the download rows of the template whose id is the argument.
+            string downloadcount = ac.GetScalarValue("SELECT COUNT(*) FROM [pl_td_template_push_downloads] WHERE template_id = @id", "id", id);
             ac = null;
             // Int32.Parse throws on null or non-numeric text; COUNT(*) always returns a number, so
             // it only fails if GetScalarValue yields no text.
@@ -334,9 +333,9 @@ namespace DrameTra.ReportLibrary
         public List<object> GetTemplateDownloadCounts()
         {
             Access ac = new Access(connectionString);
-            // Grouping includes the product name, which is not selected, so one template can
-            // appear in several rows with the same name and id, one per product.
-            List<object> list = ac.RetrieveDataWithDataReader(@"SELECT pl_libs.name, pl_libs.id, COUNT(download_date) 'count' FROM pl_td_template_push_downloads INNER JOIN pl_libs ON pl_td_template_push_downloads.template_id = pl_libs.id INNER JOIN pl_td_template_push_directive ON pl_td_template_push_directive.Template_ID = pl_td_template_push_downloads.template_id INNER JOIN pl_td_targetproduct ON pl_td_template_push_directive.product_id = pl_td_targetproduct.id WHERE pl_libs.mod_dt_stamp > '2015-09-30' AND download_date > '2015-10-05' AND [pl_td_targetproduct].[name] <> 'Sage 50 US v17' GROUP BY pl_td_targetproduct.name, pl_libs.name, pl_libs.id");
+            // One row per template; each download is counted once, however many of the products
+            // the template is pushed to.
+            List<object> list = ac.RetrieveDataWithDataReader(@"SELECT pl_libs.name, pl_libs.id, COUNT(DISTINCT pl_td_template_push_downloads.id) 'count' FROM pl_td_template_push_downloads INNER JOIN pl_libs ON pl_td_template_push_downloads.template_id = pl_libs.id INNER JOIN pl_td_template_push_directive ON pl_td_template_push_directive.Template_ID = pl_td_template_push_downloads.template_id INNER JOIN pl_td_targetproduct ON pl_td_template_push_directive.product_id = pl_td_targetproduct.id WHERE pl_libs.mod_dt_stamp > '2015-09-30' AND download_date > '2015-10-05' AND [pl_td_targetproduct].[name] <> 'Sage 50 US v17' GROUP BY pl_libs.name, pl_libs.id");
             ac = null;
 
             return list;

@@ -14,9 +14,10 @@ namespace DrameTra.RestClient
         
         private eDeployedEnvironmentId _CurrRunningEnvironment;
         
-        private string _expectedAuthorizationTokenForAccessDevEnvironment = "DEVELOPMENT_AUTH_TOKEN";
-        private string _expectedAuthorizationTokenForAccessStagingEnvironment = "STAGING_AUTH_TOKEN";
-        private string _expectedAuthorizationTokenForAccessLiveEnvironment = "LIVE_AUTH_TOKEN";
+        // The tokens are settings of the machine the client runs on, not part of the build.
+        private string _expectedAuthorizationTokenForAccessDevEnvironment = Environment.GetEnvironmentVariable("DRAMETRA_DEVELOPMENT_AUTH_TOKEN");
+        private string _expectedAuthorizationTokenForAccessStagingEnvironment = Environment.GetEnvironmentVariable("DRAMETRA_STAGING_AUTH_TOKEN");
+        private string _expectedAuthorizationTokenForAccessLiveEnvironment = Environment.GetEnvironmentVariable("DRAMETRA_LIVE_AUTH_TOKEN");
 
         /// <summary>
         /// Matching is by substring and the test address is checked first, so an address containing

@@ -176,19 +176,25 @@ namespace DrameTra.RestClient
             string tempFile = "";
 
             System.IO.Stream stream = await response;
-            tempFile = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) +
-                          @"\temp_sidownloads\" + Guid.NewGuid() + ".tmp";
-            using (var fs = System.IO.File.Create(tempFile))
+            byte[] file;
+            try
             {
-                stream.CopyTo(fs);
-            }
+                tempFile = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) +
+                              @"\temp_sidownloads\" + Guid.NewGuid() + ".tmp";
+                using (var fs = System.IO.File.Create(tempFile))
+                {
+                    stream.CopyTo(fs);
+                }
 
-            // The temp file is read back whole into memory and then deleted, so the result is the
-            // full file as a byte array.
-            byte[] file = System.IO.File.ReadAllBytes(tempFile);
-            System.IO.File.Delete(tempFile);
-           
-            stream.Dispose();
+                // The temp file is read back whole into memory and then deleted, so the result is the
+                // full file as a byte array.
+                file = System.IO.File.ReadAllBytes(tempFile);
+                System.IO.File.Delete(tempFile);
+            }
+            finally
+            {
+                stream.Dispose();
+            }
             stream = null;
                         
             return file;
@@ -210,7 +216,7 @@ namespace DrameTra.RestClient
 
             HttpResponseMessage httpMessage = null;
             if (HttpActionStarted != null)
-                HttpActionStarted("POST", _url + System.Environment.NewLine + httpContent.ToString());
+                HttpActionStarted("POST", _url + System.Environment.NewLine + json);
 
 
             var anyMessage = _client.PostAsync(_url, httpContent);

@@ -64,7 +64,7 @@ namespace DrameTra.Tests
         public async Task CreatesListsAndDeletesThroughTheStore()
         {
             await Publish("SG50US", "Live", "Sales");
-            await Publish("PASEVO", "Other", "Stock");
+            await Publish("PASEVO", "Other", @"Stock\Levels");
             var retriever = new ObjectRetriever(_baseUri);
 
             var products = await retriever.GetProducts();
@@ -76,10 +76,14 @@ namespace DrameTra.Tests
             Assert.Equal("Finance", updates[1].TemplatePackName);
             Assert.All(updates, u => Assert.Equal("Live", u.ConnectionName));
             Assert.Equal(4, (await retriever.GetTemplatesForAllProducts()).Count);
+            Assert.Equal(@"Stock\Levels", (await retriever.GetTemplateUpdates("PASEVO"))[0].FolderName);
 
             await new ObjectDeletor(_baseUri).DeleteTemplatePushDirective(updates[0].TemplatePushDirectiveId);
             Assert.Equal(new[] { "Income Statement" }, (await retriever.GetTemplateUpdates("SG50US")).Select(u => u.Name));
             await Assert.ThrowsAsync<System.Net.Http.HttpRequestException>(() => new ObjectDeletor(_baseUri).DeleteTemplatePushDirective(99));
+
+            int quoted = (int)await new ObjectCreator(_baseUri).CreateProduct("Sage 50 \"Premium\"", "SG50PR", "token");
+            Assert.Equal("Sage 50 \"Premium\"", (await retriever.GetProducts()).Single(p => p.id == quoted).ProductName);
         }
 
         [Fact]
@@ -104,20 +108,13 @@ namespace DrameTra.Tests
                 usage.Select(u => string.Join("|", u.Count, u.EnvironmentName, u.StatName, u.StatActionType, u.Month, u.Year)));
         }
 
-        ReportUpdater Updater(string repository)
-        {
-            var updater = new ReportUpdater(_baseUri, repository);
-            updater.Status += s => { };
-            return updater;
-        }
-
         [Fact]
         public async Task UpdaterImportsWhatTheRepositoryLacks()
         {
             await Publish("SG50US", "Live", "Sales");
             string repo = _m.Folder();
             _m.File(repo + "/connections.txt", "Live\n");
-            var updater = Updater(repo);
+            var updater = new ReportUpdater(_baseUri, repo);
             var progress = new List<double>();
             bool complete = false;
             updater.Progress += p => progress.Add(p);
@@ -145,7 +142,7 @@ namespace DrameTra.Tests
             await Publish("SG50US", connection, folder);
             string repo = _m.Folder();
             _m.File(repo + "/connections.txt", "Live\n");
-            var updater = Updater(repo);
+            var updater = new ReportUpdater(_baseUri, repo);
             await updater.SetImportInstructions(new List<string>(), "SG50US");
             Assert.Equal(message, Assert.Throws<Exception>(() => updater.RunPreUpdateAssertions()).Message);
             Assert.False(File.Exists(repo + "/reports.txt"));
@@ -166,15 +163,17 @@ namespace DrameTra.Tests
         {
             _server.Dispose();
             int port = FreePort();
-            using (var server = new TemplateStoreServer(port, _templates, "STAGING_AUTH_TOKEN"))
+            Environment.SetEnvironmentVariable("DRAMETRA_STAGING_AUTH_TOKEN", "staging-token");
+            using (var server = new TemplateStoreServer(port, _templates, "staging-token"))
             {
                 server.Start();
                 string root = "http://127.0.0.1:" + port;
                 Assert.NotNull(await new JsonReader(root + "/teststage.example/api/products/", 1).GetJSONArrayAsync());
                 var refused = await Assert.ThrowsAsync<Exception>(() => new JsonReader(root + "/api/products/", 1).GetJSONArrayAsync());
                 Assert.Contains("401", refused.Message);
-                Assert.NotNull(await new JsonReader(root + "/api/products/", "STAGING_AUTH_TOKEN").GetJSONArrayAsync());
+                Assert.NotNull(await new JsonReader(root + "/api/products/", "staging-token").GetJSONArrayAsync());
             }
+            Environment.SetEnvironmentVariable("DRAMETRA_STAGING_AUTH_TOKEN", null);
         }
     }
 }
