@@ -7,7 +7,8 @@ Module COMWrapperWorkerProcs
 
   ''' <summary>
   ''' A Nothing source yields an empty Collection, not Nothing. ObjectType picks the wrapper class.
-  ''' Only eReport items get Code, SystemCode and ModuleCode, so those stay Nothing on folders.
+  ''' Only eReport items get Code, SystemCode and ModuleCode, so those stay Nothing on folders; they
+  ''' also get their Description when IncludeDescriptionProperty is True.
   ''' </summary>
   Public Function GetVB6CollectionFromEvdaviaCollection(ByRef EvdaviaCollection As Object, ByVal ObjectType As eEvdaviaObjectType, Optional ByVal IncludeDescriptionProperty As Boolean = False) As Collection
 
@@ -37,6 +38,7 @@ Module COMWrapperWorkerProcs
             lobjNewObject.Code = .Code
             lobjNewObject.SystemCode = .SystemCode
             lobjNewObject.ModuleCode = .MuduleCode
+            If IncludeDescriptionProperty Then CType(lobjNewObject, Report).Description = .Description
           End With
         End If
 

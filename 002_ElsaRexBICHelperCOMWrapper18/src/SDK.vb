@@ -302,7 +302,7 @@ Public Class SDK
 
   ''' <summary>
   ''' UserName holds pipe-separated names, e.g. "anna|ben" syncs two users. With AdminUser, the same
-  ''' names are also passed as admins. Otherwise the admin list is built from an empty string. One
+  ''' names are also passed as admins. Otherwise the admin list is empty. One
   ''' Password and the TenantCode apply to all names.
   ''' </summary>
   Public Sub CreateUser(UserName As Object, Password As String, AdminUser As Boolean)
@@ -310,7 +310,7 @@ Public Class SDK
     Dim lobjEvdaviaIntegrator As Object
     lobjEvdaviaIntegrator = Me.StubEvdaviaIntegrator
 
-    lobjEvdaviaIntegrator.SyncUsers(Split(UserName, "|"), IIf(AdminUser, Split(UserName, "|"), Split("", "|")), Password, TenantCode)
+    lobjEvdaviaIntegrator.SyncUsers(Split(UserName, "|"), IIf(AdminUser, Split(UserName, "|"), New String() {}), Password, TenantCode)
 
 
   End Sub

@@ -40,14 +40,14 @@ namespace DrameTra.ProductDetection.IntegrationSDK
         }
 
         /// <summary>
-        /// Fixed folder of the sample metadata repository
+        /// Folder of the sample metadata repository
         /// </summary>
         public string RepositoryFolder
         {
             get {
-                // The path is fixed and does not follow the current user or machine. The trailing
+                // The path is under the current user's local application data. The trailing
                 // backslash lets file names be appended directly.
-                return "C:\\Users\\jane.doe\\AppData\\Local\\Evdavia (Pty) Ltd\\Integration SDK\\SampleBIMetadata\\";
+                return Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + "\\Evdavia (Pty) Ltd\\Integration SDK\\SampleBIMetadata\\";
             }
         }        
 

@@ -13,9 +13,8 @@ namespace DrameTra.ProductDetection.LorveLin
         {
             get
             {
-				// The cached flag is overwritten on every read, so a folder set by hand does not
-				// keep Detected true when the registry key is absent.
-				_detected = IsPrisaZoSoftwareInstalled();
+				// A folder set by hand keeps Detected true when the registry key is absent.
+				_detected = _detected || IsPrisaZoSoftwareInstalled();
 				return _detected;
             }
         }

@@ -8,9 +8,9 @@ namespace DrameTra.ProductDetection.PrisaZo
         {
             get
             {
-                // Reads the registry on every get, so the flag that SetRepositoryManually sets is
-                // replaced here.
-                _detected = IsPrisaZoSoftwareInstalled();
+                // Reads the registry on every get until the product is detected; the flag that
+                // SetRepositoryManually sets is kept.
+                _detected = _detected || IsPrisaZoSoftwareInstalled();
                 return _detected;
             }
         }

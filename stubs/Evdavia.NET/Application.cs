@@ -1,7 +1,7 @@
 // Stand-in for the BI host (Evdavia.NET): the application, its session and its repository.
 // The repository is a folder, named by the @REPOS_PATH@ session variable, that holds:
 //   connections.txt  the connections the repository knows, one name a line
-//   reports.txt      one report a line: folder|name|connection|published (1 or 0)
+//   reports.txt      one report a line: folder|name|connection|published (1 or 0)[|description]
 //   Reports/         the imported report files, one folder each
 //   runs.log, launches.log, users.txt  what was run, launched and synchronised
 using System;
@@ -173,11 +173,13 @@ namespace Evdavia.NET
             Name = line[1];
             MuduleCode = line[0];
             SystemCode = line.Length > 2 ? line[2] : "";
+            Description = line.Length > 4 ? line[4] : "";
         }
 
         public string Code => Name;
         public string SystemCode { get; }
         public string MuduleCode { get; }
+        public string Description { get; }
 
         public void Run()
         {

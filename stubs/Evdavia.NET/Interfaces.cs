@@ -99,6 +99,7 @@ namespace Evdavia.NET.Interfaces
         string Code { get; }
         string SystemCode { get; }
         string MuduleCode { get; }
+        string Description { get; }
     }
 
     /// <summary>A report file to import, as the repository's import lists describe it.</summary>

@@ -1,7 +1,6 @@
 extern alias RalviZo;
 extern alias Sage100;
 using System;
-using System.ComponentModel;
 using System.IO;
 using DrameTra.ProductDetection;
 using Microsoft.Win32;
@@ -19,6 +18,7 @@ namespace DrameTra.Tests
             d.RunDetection();
             Assert.True(d.Detected);
             Assert.Equal("SISDK76", d.Code);
+            Assert.StartsWith(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), d.RepositoryFolder);
             Assert.EndsWith("SampleBIMetadata\\", d.RepositoryFolder);
             Assert.Throws<NotSupportedException>(() => d.SetRepositoryManually("x"));
         }
@@ -32,14 +32,16 @@ namespace DrameTra.Tests
             {
                 var d = (ISIDetect)Activator.CreateInstance(detector);
                 Machine.RemoveKey(Registry.CurrentUser, key);
-                d.SetRepositoryManually("/repo");
                 Assert.False(d.Detected);
+                d.SetRepositoryManually("/repo");
+                Assert.True(d.Detected);
+                Assert.Equal("/repo", d.RepositoryFolder);
 
                 m.Key(Registry.CurrentUser, key).Close();
+                d = (ISIDetect)Activator.CreateInstance(detector);
                 d.RunDetection();
                 Assert.True(d.Detected);
                 Assert.True(d.RequiresManualRepositoryIdentification);
-                Assert.Equal("/repo", d.RepositoryFolder);
                 Assert.Equal(code, d.Code);
             }
         }
@@ -65,7 +67,9 @@ namespace DrameTra.Tests
                 Assert.Contains("Canadian", d.ProductName);
 
                 m.File(settings + "/DrameTraReporting/Config.ini", "[Repository]\nPath=" + repo + "/gone\n");
-                Assert.Throws<Win32Exception>(() => d.RunDetection());
+                d = new RalviZo::DrameTra.ProductDetection.RalviZo.Detector();
+                d.RunDetection();
+                Assert.False(d.Detected);
             }
         }
 
@@ -82,6 +86,8 @@ namespace DrameTra.Tests
                 var missingSvd = new Sage100::SI.Sage100v50Detector.Detector();
                 Assert.Throws<Exception>(() => missingSvd.RunDetection());
                 Assert.False(missingSvd.Detected);
+                missingSvd.SetRepositoryManually("/manual");
+                Assert.Equal("/manual", missingSvd.RepositoryFolder);
 
                 m.File(repo + "/evdavia.svd");
                 var d = new Sage100::SI.Sage100v50Detector.Detector();

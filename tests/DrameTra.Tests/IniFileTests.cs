@@ -46,7 +46,7 @@ namespace DrameTra.Tests
                 Assert.Equal(0, reread.IniReadNumber("Limits", "Missing"));
 
                 reread.IniWriteValue("Limits", "Count", "40000");
-                Assert.Throws<OverflowException>(() => (int)reread.IniReadNumber("Limits", "Count"));
+                Assert.Equal(40000, reread.IniReadNumber("Limits", "Count"));
                 reread.IniWriteValue("Limits", "Count", new string('7', 300));
                 Assert.Equal(254, ((string)reread.IniReadValue("Limits", "Count")).Length);
             }

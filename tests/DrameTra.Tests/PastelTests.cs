@@ -18,7 +18,7 @@ namespace DrameTra.Tests
         {
             yield return new object[] { typeof(ElsaRex::DrameTra.ProductDetection.ElsaRex.Detector), typeof(ElsaRex::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV14", null };
             yield return new object[] { typeof(SyroRia::DrameTra.ProductDetection.SyroRia.Detector), typeof(SyroRia::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV17", null };
-            yield return new object[] { typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV18.Detector), typeof(ElsaRexV18::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV17", typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV19.Detector) };
+            yield return new object[] { typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV18.Detector), typeof(ElsaRexV18::ElsaRex.BIC.Bridge.PastelBICSettings), "PASPRTV18", typeof(ElsaRexV18::DrameTra.ProductDetection.ElsaRexV19.Detector) };
         }
 
         static object Setting(Type settings, string name) => settings.GetProperty(name).GetValue(null);

@@ -40,6 +40,7 @@ namespace DrameTra.Tests
             WriteIni(_m, _iniFolder, "Peachtree260.ini", "2018", "/data/2018");
             WriteIni(_m, _iniFolder, "Peachtree270.ini", "2019", "/data/2019");
             WriteIni(_m, _iniFolder, "Peachtree280.ini", "2014", "/data/2014");
+            WriteIni(_m, _iniFolder, "Peachtree250.ini", "", "/data/none");
 
             var detect = new DetectSage50();
             Assert.Equal(new[] { "2018", "2019" }, detect.PeachtreeIniInfoList.Select(i => i.ReleaseYear).OrderBy(y => y));

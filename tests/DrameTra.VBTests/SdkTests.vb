@@ -10,7 +10,7 @@ Public Class SdkTests
 
   Public Sub New()
     Directory.CreateDirectory(Repo)
-    File.WriteAllLines(Path.Combine(Repo, "reports.txt"), {"Sales|Monthly|Live|1", "Sales|Weekly|Live|0", "Stock|Levels|Warehouse|0"})
+    File.WriteAllLines(Path.Combine(Repo, "reports.txt"), {"Sales|Monthly|Live|1|Month end sales", "Sales|Weekly|Live|0", "Stock|Levels|Warehouse|0"})
   End Sub
 
   Public Sub Dispose() Implements IDisposable.Dispose
@@ -64,6 +64,7 @@ Public Class SdkTests
     Assert.Equal("Monthly", first.Code)
     Assert.Equal("Live", first.SystemCode)
     Assert.Equal("Sales", first.ModuleCode)
+    Assert.Equal("Month end sales", first.Description)
     first.Run()
     Assert.Equal({"Monthly"}, File.ReadAllLines(Path.Combine(Repo, "runs.log")))
 

@@ -85,8 +85,8 @@ namespace Ini
             // A missing or empty value reads as 0 rather than failing.
             if (String.IsNullOrEmpty(temp.ToString()) == true) return 0;
 
-            // Convert.ToInt16 limits results to -32768..32767; larger or non-numeric text throws.
-            return Convert.ToInt16(temp.ToString());
+            // Any whole number in the int range is read; non-numeric text throws.
+            return Convert.ToInt32(temp.ToString());
         }
 
         private string getExecutingPath()

@@ -94,8 +94,8 @@ namespace Ini
             int i = GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
             if(String.IsNullOrEmpty(temp.ToString()))
                return 0;
-            // Values outside the Int16 range or non-numeric text throw instead of returning 0.
-            return Convert.ToInt16(temp.ToString());
+            // Values outside the int range or non-numeric text throw instead of returning 0.
+            return Convert.ToInt32(temp.ToString());
         }
 
         private string getExecutingPath()

@@ -104,9 +104,9 @@ namespace Ini
 
             if (string.IsNullOrEmpty(value.ToString()))
                 return 0;
-            // Convert.ToInt16 throws FormatException for non-numeric text and OverflowException
-            // outside -32768..32767, even though the method returns int.
-            return Convert.ToInt16(value.ToString());
+            // Convert.ToInt32 throws FormatException for non-numeric text and OverflowException
+            // outside the int range.
+            return Convert.ToInt32(value.ToString());
         }
 
          private string getExecutingPath()

@@ -96,7 +96,7 @@ namespace Ini
             if (String.IsNullOrEmpty(temp.ToString()))
                 return 0;
             else
-                return Convert.ToInt16(temp.ToString());
+                return Convert.ToInt32(temp.ToString());
 
         }
 

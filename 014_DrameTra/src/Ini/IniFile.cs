@@ -123,9 +123,9 @@ namespace Ini
                 return 0;
             }
 
-            // A missing or empty value gives 0; text outside the Int16 range throws
+            // A missing or empty value gives 0; text outside the int range throws
             // OverflowException and non-numeric text throws FormatException.
-            return System.Convert.ToInt16(stringBuilderValue.ToString());
+            return System.Convert.ToInt32(stringBuilderValue.ToString());
         }
 
         private string getExecutingPath()

@@ -34,7 +34,7 @@ namespace SI.Sage100v50Detector
 			// Opened writable although only read here; returns null when the key is absent.
 			using(RegistryKey masVersionKey = Registry.CurrentUser.OpenSubKey("Software\\Sage Software\\MAS 90 Business Desktop\\Settings", true))
 			{
-				if(masVersionKey != null)
+				if(masVersionKey != null && masVersionKey.GetValue("Version") != null)
 				{
 					string masVersion = masVersionKey.GetValue("Version").ToString();
 					// Keeps the major digit, the dot and one digit after it, so "5.30.1" gives
@@ -43,7 +43,7 @@ namespace SI.Sage100v50Detector
 					string versionPrefix = masVersion.Trim().Substring(0, masVersion.IndexOf(".") + 2);
 
 					// Any prefix other than the two listed leaves the name empty, as does a
-					// missing key.
+					// missing key or Version value.
 					switch (versionPrefix)
 					{
 						case "5.3":
@@ -169,8 +169,11 @@ namespace SI.Sage100v50Detector
 
 		public void SetRepositoryManually(string Folder)
 		{
-			// Replaces the first entry only, so it throws when detection found no path.
-			_reposPaths[0] = Folder;
+			// Replaces the first entry, or adds it when detection found no path.
+			if (_reposPaths.Count == 0)
+				_reposPaths.Add(Folder);
+			else
+				_reposPaths[0] = Folder;
 		}
 
 		public string Code

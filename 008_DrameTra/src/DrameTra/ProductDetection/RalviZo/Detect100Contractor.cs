@@ -11,13 +11,20 @@ namespace DrameTra.ProductDetection.RalviZo
             Repository repo = new Repository();
 
             // Path is computed on each read and throws Win32Exception when the configured folder
-            // is missing, so this null check only covers a missing settings folder or Config.ini.
-            if (repo.Path != null)
+            // is missing, which counts as no repository, as a missing settings folder or
+            // Config.ini (null) does.
+            try
             {
-                if (System.IO.Directory.Exists(repo.Path))
+                if (repo.Path != null)
                 {
-                    exists = true;
+                    if (System.IO.Directory.Exists(repo.Path))
+                    {
+                        exists = true;
+                    }
                 }
+            }
+            catch (System.ComponentModel.Win32Exception)
+            {
             }
             return exists;
         }

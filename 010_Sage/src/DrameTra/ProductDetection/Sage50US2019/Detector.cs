@@ -77,7 +77,7 @@ namespace DrameTra.ProductDetection.Sage50US2019
             var sb = new StringBuilder();
             // Builds a folder path with a trailing backslash, for example "C:\Data\Busint\PCW\"
             // for DataPath "C:\Data" and short name "PCW".
-            sb.AppendFormat(@"{0}\{1}\{2}\", peachInfo.DataPath.ToString(), "Busint",
+            sb.AppendFormat(@"{0}\{1}\{2}\", peachInfo.DataPath, "Busint",
                             peachInfo.ProductShortName);
 
             var dirOrFile = sb.ToString();

@@ -29,10 +29,11 @@ namespace Sage.Sage50US2019.Discovery
             get
             {
                 // Scans only on first access; an empty result is cached too, so an installation
-                // added later stays unseen until the cache is reset.
+                // added later stays unseen until the cache is reset. The list is cached only once
+                // the scan has finished, so a scan that throws is made again on the next access.
                 if (null == s_iniInfoList)
                 {
-                    s_iniInfoList = new List<PeachtreeIniInfo>();
+                    var iniInfoList = new List<PeachtreeIniInfo>();
 
                     string appDataDir = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData);
 
@@ -49,13 +50,14 @@ namespace Sage.Sage50US2019.Discovery
                             PeachtreeIniInfo ini = new PeachtreeIniInfo(inifil.FullName);
 
                             // Convert.ToInt32 throws FormatException on a non-numeric year; an
-                            // empty year becomes 0 and is skipped.
-                            if (StandardReleases.Contains(Convert.ToInt32(ini.ReleaseYear)))
+                            // empty year is skipped.
+                            if (ini.ReleaseYear.Length > 0 && StandardReleases.Contains(Convert.ToInt32(ini.ReleaseYear)))
                             {
-                                s_iniInfoList.Add(ini);
+                                iniInfoList.Add(ini);
                             }
                         }
                     }
+                    s_iniInfoList = iniInfoList;
                 }
 
                 return s_iniInfoList;

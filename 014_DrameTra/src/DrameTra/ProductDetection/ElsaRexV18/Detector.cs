@@ -7,7 +7,7 @@ namespace DrameTra.ProductDetection.ElsaRexV18
 
     public class Detector : ISIDetect
     {
-        private const string PRODUCT_CODE_SI_ELSAREX_PRT_V18 = "PASPRTV17";
+        private const string PRODUCT_CODE_SI_ELSAREX_PRT_V18 = "PASPRTV18";
         private bool _detected = false;
 
         public bool Detected { get { return _detected; } }
