@@ -83,10 +83,7 @@ namespace DrameTra.Data
 
                 if (parameterName != "")
                 {
-                    if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                        cmd.Parameters.Add(new System.Data.OleDb.OleDbParameter(parameterName, parameterValue));
-                    else
-                        cmd.Parameters.Add(new SqlParameter(parameterName, parameterValue));
+                    AddParameter(cmd, parameterName, parameterValue);
                 }
 
                 object v = cmd.ExecuteScalar();
@@ -185,10 +182,7 @@ namespace DrameTra.Data
 
                     if (parameterName != "")
                     {
-                        if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                            ic.Parameters.Add(new System.Data.OleDb.OleDbParameter(parameterName, parameterValue));
-                        else
-                            ic.Parameters.Add(new SqlParameter(parameterName, parameterValue));
+                        AddParameter(ic, parameterName, parameterValue);
                     }
 
                     IDataReader rd = null;
@@ -325,10 +319,7 @@ namespace DrameTra.Data
                     int i = 0;
                     foreach (string f in fields)
                     {
-                        if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                            cmd.Parameters.Add(new System.Data.OleDb.OleDbParameter(f, values[i]));
-                        else
-                            cmd.Parameters.Add(new SqlParameter(f, values[i]));
+                        AddParameter(cmd, f, values[i]);
                         i++;
                     }
 
@@ -483,6 +474,17 @@ namespace DrameTra.Data
                 throw new Exception("Value contains characters that could result in SQL injection. Call Rejected.");
             }
 
+        }
+
+        /// <summary>
+        /// Adds a parameter of the command's own kind, SqlParameter or OleDbParameter.
+        /// </summary>
+        private static void AddParameter(IDbCommand cmd, string name, object value)
+        {
+            IDbDataParameter parameter = cmd.CreateParameter();
+            parameter.ParameterName = name;
+            parameter.Value = value;
+            cmd.Parameters.Add(parameter);
         }
 
         private static string QuoteIdentifier(string name)

@@ -34,9 +34,9 @@ namespace SI.Sage100v50Detector
 			// Opened writable although only read here; returns null when the key is absent.
 			using(RegistryKey masVersionKey = Registry.CurrentUser.OpenSubKey("Software\\Sage Software\\MAS 90 Business Desktop\\Settings", true))
 			{
-				if(masVersionKey != null && masVersionKey.GetValue("Version") != null)
+				if(masVersionKey != null && masVersionKey.GetValue("Version") is object versionValue)
 				{
-					string masVersion = masVersionKey.GetValue("Version").ToString();
+					string masVersion = versionValue.ToString();
 					// Keeps the major digit, the dot and one digit after it, so "5.30.1" gives
 					// "5.3". The index comes from the untrimmed string, so leading spaces shift
 					// the cut.
