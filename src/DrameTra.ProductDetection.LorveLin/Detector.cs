@@ -5,7 +5,7 @@ namespace DrameTra.ProductDetection.LorveLin
 {
     public class Detector : ISIDetect
     {
-        private const string PRODUCT_CODE_SI_PRISAZO = "PASEVO50V8";
+        private const string PRODUCT_CODE_SI_LORVELIN = "PASEVO50V8";
         private string _reposFolder = "";
         private bool _detected;
 
@@ -14,7 +14,7 @@ namespace DrameTra.ProductDetection.LorveLin
             get
             {
 				// A folder set by hand keeps Detected true when the registry key is absent.
-				_detected = _detected || IsPrisaZoSoftwareInstalled();
+				_detected = _detected || IsLorveLinSoftwareInstalled();
 				return _detected;
             }
         }
@@ -44,9 +44,9 @@ namespace DrameTra.ProductDetection.LorveLin
             _detected = true;
         }
 
-        public string Code => PRODUCT_CODE_SI_PRISAZO;
+        public string Code => PRODUCT_CODE_SI_LORVELIN;
 
-        public bool IsPrisaZoSoftwareInstalled()
+        public bool IsLorveLinSoftwareInstalled()
         {
 			// Opening with write access means a key readable only for reading yields an exception
 			// here rather than false.

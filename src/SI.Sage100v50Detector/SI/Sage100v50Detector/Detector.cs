@@ -12,7 +12,7 @@ namespace SI.Sage100v50Detector
 	public class Detector : DrameTra.ProductDetection.ISIDetect
 	{
 		#region "Constants"
-			private const string PRODUCT_CODE_SI_SAGE500_V5 = "SAGE100PVX";
+			private const string PRODUCT_CODE_SI_SAGE100_PVX = "SAGE100PVX";
 		#endregion
 
 		#region  "Common Properties"
@@ -180,7 +180,7 @@ namespace SI.Sage100v50Detector
 		{
 			get
 			{
-				return PRODUCT_CODE_SI_SAGE500_V5;
+				return PRODUCT_CODE_SI_SAGE100_PVX;
 			}
 		}
 		#endregion

@@ -8,7 +8,7 @@ namespace DrameTra.ProductDetection.ElsaRex
         /// <summary>
         /// Reported through Code as this product's identifier for the reporting tool.
         /// </summary>
-        private const string PRODUCT_CODE_SI_SAGE_X3 = "PASPRTV14";
+        private const string PRODUCT_CODE_SI_ELSAREX_PRT_V14 = "PASPRTV14";
         private bool _detected=false;
 
         #region ISIMetadataRepositoryIdentifier Members
@@ -92,7 +92,7 @@ namespace DrameTra.ProductDetection.ElsaRex
         {
             get
             {
-                return PRODUCT_CODE_SI_SAGE_X3;
+                return PRODUCT_CODE_SI_ELSAREX_PRT_V14;
             }
         }
 
