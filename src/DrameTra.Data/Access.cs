@@ -17,12 +17,12 @@ namespace DrameTra.Data
             set { _dataAccessInternalTechnique = value; }
         }
 
-        IDbConnection _odbcConn = null;
-        string _conn = "";
+        IDbConnection _dbConnection = null;
+        string _connectionString = "";
 
-        public Access(string ConnectionSting)
+        public Access(string ConnectionString)
         {
-            this._conn = ConnectionSting;
+            this._connectionString = ConnectionString;
             DataAccessInternalTechnique = eDataAccessInternalTechnique.eUseSQLClient;
         }
 
@@ -30,23 +30,23 @@ namespace DrameTra.Data
         {
             try
             {
-                if (_odbcConn == null)
+                if (_dbConnection == null)
                 {
                     if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                        _odbcConn = new System.Data.OleDb.OleDbConnection();
+                        _dbConnection = new System.Data.OleDb.OleDbConnection();
                     else
-                        _odbcConn = new SqlConnection();
+                        _dbConnection = new SqlConnection();
 
-                    _odbcConn.ConnectionString = this._conn;
+                    _dbConnection.ConnectionString = this._connectionString;
                 }
                 //Put this to handle reopen connection after timeout
-                if (_odbcConn.State != ConnectionState.Open)
+                if (_dbConnection.State != ConnectionState.Open)
                 {
-                    _odbcConn.ConnectionString = this._conn; //This is done because if we do not set the ConnectionString again we get an Exception...
-                    _odbcConn.Open();
+                    _dbConnection.ConnectionString = this._connectionString; //This is done because if we do not set the ConnectionString again we get an Exception...
+                    _dbConnection.Open();
                 }
 
-                return _odbcConn;
+                return _dbConnection;
             }
             catch (Exception ex)
             {
@@ -110,7 +110,7 @@ namespace DrameTra.Data
             {
                 object[,] ret = null;
 
-                using (IDbConnection _conn = DatabaseConnection())
+                using (IDbConnection connection = DatabaseConnection())
                 {
                     DataSet ds = new DataSet("EvdaviaCommunityDataSet");
                     DataTable dt = new DataTable("requesteddata");
@@ -150,7 +150,7 @@ namespace DrameTra.Data
                         }
                         aj++;
                     }
-                    _conn.Dispose();
+                    connection.Dispose();
                 }
                 return (ret);
             }
@@ -170,14 +170,14 @@ namespace DrameTra.Data
 
             try
             {
-                using (IDbConnection _conn = DatabaseConnection())
+                using (IDbConnection connection = DatabaseConnection())
                 {
                     IDbCommand ic = null;
 
                     if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                        ic = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)_conn);
+                        ic = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)connection);
                     else
-                        ic = new SqlCommand(SQL, (SqlConnection)_conn);
+                        ic = new SqlCommand(SQL, (SqlConnection)connection);
 
 
                     if (parameterName != "")
@@ -205,7 +205,7 @@ namespace DrameTra.Data
                         }
                         result.Add(resultRow);
                     }
-                    _conn.Dispose();
+                    connection.Dispose();
                     return (result);
                 }
 
@@ -225,18 +225,18 @@ namespace DrameTra.Data
 
                 SQL = string.Format(SQL, tableName, fieldNames, values);
 
-                using (IDbConnection _conn = DatabaseConnection())
+                using (IDbConnection connection = DatabaseConnection())
                 {
                     IDbCommand cmd = null;
 
                     if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                        cmd = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)_conn);
+                        cmd = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)connection);
                     else
-                        cmd = new SqlCommand(SQL, (SqlConnection)_conn);
+                        cmd = new SqlCommand(SQL, (SqlConnection)connection);
 
                     cmd.ExecuteNonQuery();
                     cmd = null;
-                    _conn.Dispose();
+                    connection.Dispose();
                 }
             }
             catch (Exception ex)
@@ -249,18 +249,18 @@ namespace DrameTra.Data
         {
             try
             {
-                using (IDbConnection _conn = DatabaseConnection())
+                using (IDbConnection connection = DatabaseConnection())
                 {
                     IDbCommand cmd = null;
 
                     if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                        cmd = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)_conn);
+                        cmd = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)connection);
                     else
-                        cmd = new SqlCommand(SQL, (SqlConnection)_conn);
+                        cmd = new SqlCommand(SQL, (SqlConnection)connection);
 
                     cmd.ExecuteNonQuery();
                     cmd = null;
-                    _conn.Dispose();
+                    connection.Dispose();
                 }
             }
             catch (Exception ex)
@@ -305,14 +305,14 @@ namespace DrameTra.Data
             {
                 string SQL = procName;
 
-                using (IDbConnection _conn = DatabaseConnection())
+                using (IDbConnection connection = DatabaseConnection())
                 {
                     IDbCommand cmd = null;
 
                     if (DataAccessInternalTechnique == eDataAccessInternalTechnique.eUseOLEDB)
-                        cmd = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)_conn);
+                        cmd = new System.Data.OleDb.OleDbCommand(SQL, (System.Data.OleDb.OleDbConnection)connection);
                     else
-                        cmd = new SqlCommand(SQL, (SqlConnection)_conn);
+                        cmd = new SqlCommand(SQL, (SqlConnection)connection);
 
                     cmd.CommandType = CommandType.StoredProcedure;
 
@@ -325,7 +325,7 @@ namespace DrameTra.Data
 
                     cmd.ExecuteNonQuery();
                     cmd = null;
-                    _conn.Dispose();
+                    connection.Dispose();
                 }
             }
             catch (Exception ex)
@@ -396,11 +396,11 @@ namespace DrameTra.Data
             try
             {
                 //add this to make sure process always closes
-                if (_odbcConn != null)
+                if (_dbConnection != null)
                 {
-                    if (_odbcConn.State != ConnectionState.Closed)
+                    if (_dbConnection.State != ConnectionState.Closed)
                     {
-                        _odbcConn.Close();
+                        _dbConnection.Close();
                     }
                 }
             }
@@ -421,13 +421,13 @@ namespace DrameTra.Data
         {
             try
             {
-                if (_odbcConn != null)
+                if (_dbConnection != null)
                 {
-                    if (_odbcConn.State != ConnectionState.Closed)
+                    if (_dbConnection.State != ConnectionState.Closed)
                     {
-                        _odbcConn.Close();
+                        _dbConnection.Close();
                     }
-                    _odbcConn.Dispose();
+                    _dbConnection.Dispose();
                 }
             }
             catch (Exception ex)

@@ -18,9 +18,9 @@ namespace DrameTra.ReportLibrary
     {
         private string connectionString = "";
 
-        public SITemplateLibraryDataObjectRetrieval(string ConnectionSting)
+        public SITemplateLibraryDataObjectRetrieval(string ConnectionString)
         {
-            connectionString = ConnectionSting;
+            connectionString = ConnectionString;
         }
 
 
@@ -381,10 +381,10 @@ namespace DrameTra.ReportLibrary
             DateTime time = System.DateTime.Now;
             // Minute precision only: two downloads of one template in the same minute log the same
             // timestamp text.
-            string timeFomat = "d MMM yyyy HH:mm";
+            string timeFormat = "d MMM yyyy HH:mm";
             // The download is logged before the blob is read, so a failed or missing blob still
             // counts as a download.
-            ac.InsertRecord("pl_td_template_push_downloads", new string[] { "template_id", "download_date" }, new string[] { id, time.ToString(timeFomat) });
+            ac.InsertRecord("pl_td_template_push_downloads", new string[] { "template_id", "download_date" }, new string[] { id, time.ToString(timeFormat) });
 
             // The blob is written under tempFileFolder and returned as a stream; the caller owns
             // the stream and must dispose it.
