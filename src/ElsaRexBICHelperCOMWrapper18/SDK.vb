@@ -1,6 +1,6 @@
 Public Class SDK
 
-  Private objReporistory As Object
+  Private objRepository As Object
 
 #Region "API Start Up"
 
@@ -162,13 +162,13 @@ Public Class SDK
 
     AssertReady()
 
-    If Me.objReporistory Is Nothing Then
-      Me.objReporistory = Me.StubEvdaviaApplication().Repositories(0)
-      Me.objReporistory.User = "system"
-      Me.objReporistory.TenantCode = Me.mstrTenantCode
+    If Me.objRepository Is Nothing Then
+      Me.objRepository = Me.StubEvdaviaApplication().Repositories(0)
+      Me.objRepository.User = "system"
+      Me.objRepository.TenantCode = Me.mstrTenantCode
     End If
 
-    StubEvdaviaRepository = Me.objReporistory
+    StubEvdaviaRepository = Me.objRepository
 
 
   End Function
