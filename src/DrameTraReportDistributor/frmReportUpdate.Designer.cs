@@ -583,7 +583,7 @@ namespace DrameTra.ReportDistributor
             this.Name = "frmReportUpdate";
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
             this.Text = "Contoso Insight Report Utility";
-            this.Load += new System.EventHandler(this.Form1_Load);
+            this.Load += new System.EventHandler(this.frmReportUpdate_Load);
             this.statusBar.ResumeLayout(false);
             this.statusBar.PerformLayout();
             this.panelDebug.ResumeLayout(false);

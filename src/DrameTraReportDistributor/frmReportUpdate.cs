@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using System.IO;
 using System.Linq;
 using Evdavia.NET;
-using System.Diagnostics.Eventing.Reader;
 using System.Diagnostics;
 using DrameTra.ProductDetection;
 using System.Threading.Tasks;
@@ -40,7 +39,7 @@ namespace DrameTra.ReportDistributor
         {
             base.ScaleControl(factor, specified);
             // Each ScaleControl call multiplies into the running factor rather than replacing it.
-            // For example, a move from 96 to 144 DPI gives 1.5, and Form1_Load multiplies its
+            // For example, a move from 96 to 144 DPI gives 1.5, and frmReportUpdate_Load multiplies its
             // design heights and the first column width by this product.
             currentScaleFactor = new SizeF(currentScaleFactor.Width * factor.Width, currentScaleFactor.Height * factor.Height);
         }
@@ -64,7 +63,7 @@ namespace DrameTra.ReportDistributor
             return boolReturn;
         }
 
-        private async void Form1_Load(object sender, EventArgs e)
+        private async void frmReportUpdate_Load(object sender, EventArgs e)
         {
             try
             {
@@ -116,12 +115,12 @@ namespace DrameTra.ReportDistributor
                 {
                     // _repos is set only in this block. The backup and restore buttons that use it
                     // are visible only when a debugger is attached.
-                    Evdavia.NET.Application alcxapp = new Evdavia.NET.Application();
+                    Evdavia.NET.Application evdaviaApp = new Evdavia.NET.Application();
                     //Set the workspace to the current product repo
-                    alcxapp.AddSessionVariable("@REPOS_PATH@", _currentDetectedProduct.RepositoryFolder);
+                    evdaviaApp.AddSessionVariable("@REPOS_PATH@", _currentDetectedProduct.RepositoryFolder);
 
                     //Get the Repository and point the events to this application
-                    _repos = (Evdavia.NET.Repository)(alcxapp.Repositories[0]);
+                    _repos = (Evdavia.NET.Repository)(evdaviaApp.Repositories[0]);
                     _repos.Deleted += new Repository.DeletedEventHandler(_repos_Deleted);
                     _repos.BackedUp += new Repository.BackedUpEventHandler(_repos_BackedUp);
                     _repos.Restored += new Repository.RestoredEventHandler(_repos_Restored);
@@ -129,7 +128,7 @@ namespace DrameTra.ReportDistributor
                     this.toolStripProgressBar1.Maximum = 100;
                     this.prgSimple.Minimum = 0;
                     this.prgSimple.Maximum = 100;
-                    alcxapp = null;
+                    evdaviaApp = null;
                 }
             }
             catch (Exception ex)
