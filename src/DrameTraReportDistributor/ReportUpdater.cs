@@ -61,11 +61,11 @@ namespace DrameTra.ReportDistributor
         {
             try
             {
-                ObjectRetriever or = new ObjectRetriever(_webAPIBaseURI);
-                or.HttpStatusMessage += new ObjectRetriever.HttpStatus(rr_HttpStatusMessage);
-                or.HttpActionStarted += new ObjectRetriever.HttpActionInitiated(rr_HttpActionStarted);
+                ObjectRetriever retriever = new ObjectRetriever(_webAPIBaseURI);
+                retriever.HttpStatusMessage += new ObjectRetriever.HttpStatus(retriever_HttpStatusMessage);
+                retriever.HttpActionStarted += new ObjectRetriever.HttpActionInitiated(retriever_HttpActionStarted);
 
-                List<SITemplateTarget> tCloud = await or.GetTemplateUpdates(SIProductCode);
+                List<SITemplateTarget> tCloud = await retriever.GetTemplateUpdates(SIProductCode);
 
                 ImportFilesCollectionFromWebAPI importFilesCloud = new ImportFilesCollectionFromWebAPI();
                 foreach (SITemplateTarget template in tCloud)
@@ -96,7 +96,7 @@ namespace DrameTra.ReportDistributor
         /// These handlers forward events from ObjectRetriever to this class's own events. They do
         /// nothing when no handler is attached.
         /// </summary>
-        void rr_HttpActionStarted(string Action, string Uri)
+        void retriever_HttpActionStarted(string Action, string Uri)
         {
             if (HttpActionStarted != null)
             {
@@ -104,7 +104,7 @@ namespace DrameTra.ReportDistributor
             }
         }
 
-        void rr_HttpStatusMessage(ObjectRetriever o, string Status)
+        void retriever_HttpStatusMessage(ObjectRetriever o, string Status)
         {
             if (HttpMessage != null)
             {
@@ -122,18 +122,18 @@ namespace DrameTra.ReportDistributor
             ReportUpdateInstruction rInst = null;
             foreach (ImportFileFromWebAPI i in importFilesCloud)
             {
-                eReportUpdateAction A;
+                eReportUpdateAction action;
                 // Matching is by exact, case-sensitive report name. A template whose name already
                 // exists is never downloaded or re-imported, even if its content differs.
                 if (ExistingReportsInRepository.Contains(i.Name))
                 {
-                    A = eReportUpdateAction.eNoActionRequired;
+                    action = eReportUpdateAction.eNoActionRequired;
                 }
                 else
                 {
-                    A = eReportUpdateAction.eImportNew;
+                    action = eReportUpdateAction.eImportNew;
                 }
-                rInst = new ReportUpdateInstruction(i, A, i.TargetFolder, i.TargetConnection, 
+                rInst = new ReportUpdateInstruction(i, action, i.TargetFolder, i.TargetConnection, 
                     i.TemplatePackName, i.TemplatePackDescription );
                 allItems.Add(rInst);
             }
@@ -166,8 +166,8 @@ namespace DrameTra.ReportDistributor
             {
                 if (i.Action == eReportUpdateAction.eImportNew)
                 {
-                    ObjectRetriever or = new ObjectRetriever(_webAPIBaseURI);
-                    or.HttpStatusMessage += new ObjectRetriever.HttpStatus(rr_HttpStatusMessage);
+                    ObjectRetriever retriever = new ObjectRetriever(_webAPIBaseURI);
+                    retriever.HttpStatusMessage += new ObjectRetriever.HttpStatus(retriever_HttpStatusMessage);
 
                     if (!Directory.Exists(SIDownloadPath))
                     {
@@ -178,7 +178,7 @@ namespace DrameTra.ReportDistributor
                     // that resolves outside the download folder throws before anything is fetched.
                     GetDownloadFileName(SIDownloadPath, i.ImportFile.Name);
                     if (Status != null) Status(string.Format("Downloading: {0}", i.ImportFile.Name));
-                    var t = or.RetrieveReportFromServer(Convert.ToInt32(i.ImportFile.ID), i.ImportFile.Name, SIDownloadPath);
+                    var t = retriever.RetrieveReportFromServer(Convert.ToInt32(i.ImportFile.ID), i.ImportFile.Name, SIDownloadPath);
                     t.ConfigureAwait(false);
                     // Downloads are awaited one at a time, so at most one request is in flight and
                     // the order follows the instruction list.
@@ -197,28 +197,28 @@ namespace DrameTra.ReportDistributor
                     // the division from producing NaN.
                     if (totalCount > 0)
                     {
-                        Progress((double)100 * ((double)parseCount / (double)totalCount));
+                        Progress(100 * ((double)parseCount / totalCount));
                     }
                     else
                     {
-                        Progress((double)100);
+                        Progress(100);
                     }
                 }
             }
             if (allTasks.Count > 0)
             {
                 Task[] tasks = allTasks.ToArray();
-                int z = 0;
+                int downloadNumber = 0;
                 foreach (Task t in tasks)
                 {
                     try
                     {
-                        z = z + 1;
-                        if (Status != null) Status(string.Format("Downloading: {0}", z.ToString()));
+                        downloadNumber = downloadNumber + 1;
+                        if (Status != null) Status(string.Format("Downloading: {0}", downloadNumber.ToString()));
                     }
                     catch (Exception e)
                     {
-                        throw new ReportDownloadException(z.ToString(),e);
+                        throw new ReportDownloadException(downloadNumber.ToString(),e);
                     }
                 }
                 foreach (ReportUpdateInstruction i in _allImportInstructions)
@@ -247,11 +247,11 @@ namespace DrameTra.ReportDistributor
                         {
                             if (totalCount > 0)
                             {
-                                Progress((double)100 * ((double)parseCount / (double)totalCount));
+                                Progress(100 * ((double)parseCount / totalCount));
                             }
                             else
                             {
-                                Progress((double)100);
+                                Progress(100);
                             }
                         }
                     }
