@@ -23,8 +23,8 @@ public static class Pathing
     /// <returns>UNC file name</returns>
     public static string GetUNCPath(string originalPath)
     {
-        var universaLpath = new StringBuilder(512);
-        var capacity = universaLpath.Capacity; // Buffer size
+        var universalPath = new StringBuilder(512);
+        var capacity = universalPath.Capacity; // Buffer size
 
         // Only paths of the form "X:..." longer than two characters are tried; UNC paths and
         // relative paths are returned unchanged.
@@ -35,7 +35,7 @@ public static class Pathing
             if (c >= 'a' && c <= 'z' || c >= 'A' && c <= 'Z')
             {
                 // Driver mapping
-                var error = WNetGetConnection(originalPath.Substring(0, 2), universaLpath, ref capacity);
+                var error = WNetGetConnection(originalPath.Substring(0, 2), universalPath, ref capacity);
                 if (error == 0)
                 {
                     // Get UNC path
@@ -43,7 +43,7 @@ public static class Pathing
                     // Strips the root so only the folder part is appended, e.g. "Z:\Reports\Repo"
                     // mapped to "\\srv\share" gives "\\srv\share\Reports\Repo".
                     string path = Path.GetFullPath(originalPath).Substring(Path.GetPathRoot(originalPath).Length);
-                    return Path.Combine(universaLpath.ToString().TrimEnd(), path);
+                    return Path.Combine(universalPath.ToString().TrimEnd(), path);
                 }
             }
         }

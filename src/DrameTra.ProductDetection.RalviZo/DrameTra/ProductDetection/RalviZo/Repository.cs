@@ -51,8 +51,7 @@ namespace DrameTra.ProductDetection.RalviZo
         /// <returns>Default Ini file instance</returns>
         private static Ini.IniFile GetDefaultIniFile()
         {
-            var evdaviaSettingsFolder = "";
-            evdaviaSettingsFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData);
+            var evdaviaSettingsFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData);
             // Do not localize. File Path
             evdaviaSettingsFolder = evdaviaSettingsFolder + @"\SageEvdavia\DrameTraReporting"; 
             // The settings file is opened with CreateFileIfNotExist false, so a missing file is
@@ -62,8 +61,7 @@ namespace DrameTra.ProductDetection.RalviZo
             string iniFilePath = evdaviaSettingsFolder + @"\Config.ini"; 
             if (File.Exists(iniFilePath))
             {
-                var objIni = new Ini.IniFile(iniFilePath, false, false);
-                return objIni;
+                return new Ini.IniFile(iniFilePath, false, false);
             }
             return null;
         }

@@ -59,7 +59,6 @@ namespace DrameTra.ProductDetection.Sage50US2019
 
         private string GetSIRepositoryFile()
         {
-            var disc = new Discovery();
             var detect = new DetectSage50();
             // Ini files are read once per process and cached statically; later runs see the same
             // result unless DetectSage50.ResetIniInfo is called.
