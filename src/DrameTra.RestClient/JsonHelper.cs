@@ -21,8 +21,6 @@ namespace DrameTra.RestClient
             stream.Position = 0;
             object result = ser.ReadObject(stream);
             stream.Dispose();
-            stream = null;
-            ser = null;
             return result;                
         }
     }

@@ -79,8 +79,7 @@ namespace DrameTra.RestClient
 
                 // Only the send is inside the first try; status checks follow so a non-success
                 // reply is reported with the URL instead of the raw status text.
-                Task<HttpResponseMessage> anyMessage = _client.GetAsync(_url);
-                httpMessage = await anyMessage;
+                httpMessage = await _client.GetAsync(_url);
 
                 if (HttpMsg != null && httpMessage != null)
                 {
@@ -132,8 +131,7 @@ namespace DrameTra.RestClient
 
             response = await httpMessage.Content.ReadAsStringAsync();
 
-            JArray jObject = JsonConvert.DeserializeObject<JArray>(response);
-            return jObject;
+            return JsonConvert.DeserializeObject<JArray>(response);
         }
 
         /// <summary>
@@ -149,8 +147,7 @@ namespace DrameTra.RestClient
             if (HttpActionStarted != null)
                 HttpActionStarted("GET", _url + id);
 
-            var response1 = _client.GetAsync(_url + id);
-            httpMsg = await response1;
+            httpMsg = await _client.GetAsync(_url + id);
             if (HttpMsg != null && httpMsg != null)
             {
                 HttpMsg(this, Convert.ToInt32(httpMsg.StatusCode).ToString() + " - " + httpMsg.ReasonPhrase);
@@ -158,11 +155,9 @@ namespace DrameTra.RestClient
 
             httpMsg.EnsureSuccessStatusCode(); //If the response contains an error code, raise an exception
 
-            Task<string> result = httpMsg.Content.ReadAsStringAsync();
-            response = await result;
+            response = await httpMsg.Content.ReadAsStringAsync();
 
-            JObject jObject = JsonConvert.DeserializeObject<JObject>(response);
-            return jObject;
+            return JsonConvert.DeserializeObject<JObject>(response);
         }
 
         /// <summary>
@@ -219,8 +214,7 @@ namespace DrameTra.RestClient
                 HttpActionStarted("POST", _url + System.Environment.NewLine + json);
 
 
-            var anyMessage = _client.PostAsync(_url, httpContent);
-            httpMessage = await anyMessage;
+            httpMessage = await _client.PostAsync(_url, httpContent);
             if (HttpMsg != null && httpMessage != null)
             {
                 HttpMsg(this, Convert.ToInt32(httpMessage.StatusCode).ToString() + " - " + httpMessage.ReasonPhrase);
@@ -228,11 +222,9 @@ namespace DrameTra.RestClient
 
             httpMessage.EnsureSuccessStatusCode(); //If the response contains an error code, raise an exception
 
-            Task<string> result = httpMessage.Content.ReadAsStringAsync();
-            response = await result;
+            response = await httpMessage.Content.ReadAsStringAsync();
 
-            JValue jObject = JsonConvert.DeserializeObject<JValue>(response);
-            return jObject;
+            return JsonConvert.DeserializeObject<JValue>(response);
         }
 
         /// <summary>
@@ -252,8 +244,7 @@ namespace DrameTra.RestClient
             if (HttpActionStarted != null)
                 HttpActionStarted("DELETE", _url + "/" + json);
 
-            var anyMessage = _client.DeleteAsync(_url + "/" + json);
-            httpMessage = await anyMessage;
+            httpMessage = await _client.DeleteAsync(_url + "/" + json);
             if (HttpMsg != null && httpMessage != null)
             {
                 HttpMsg(this, Convert.ToInt32(httpMessage.StatusCode).ToString() + " - " + httpMessage.ReasonPhrase);
@@ -261,12 +252,10 @@ namespace DrameTra.RestClient
 
             httpMessage.EnsureSuccessStatusCode(); //If the response contains an error code, raise an exception
 
-            Task<string> result = httpMessage.Content.ReadAsStringAsync();
-            response = await result;
+            response = await httpMessage.Content.ReadAsStringAsync();
 
             // As with create, the reply must be a single JSON scalar.
-            JValue jObject = JsonConvert.DeserializeObject<JValue>(response);
-            return jObject;
+            return JsonConvert.DeserializeObject<JValue>(response);
         }
     }
 }
