@@ -92,7 +92,7 @@ namespace Ini
             // Values longer than 254 characters are cut short, since the buffer holds 255
             // including the terminator.
             StringBuilder temp = new StringBuilder(255);
-            int i = GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
+            GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
             return temp.ToString();
         }
 
@@ -100,7 +100,7 @@ namespace Ini
         {
             StringBuilder value = new StringBuilder(255);
             // A missing key or section yields the empty default, which is returned as 0.
-            int response = GetPrivateProfileString(Section, Key, "", value, 255, this.path);
+            GetPrivateProfileString(Section, Key, "", value, 255, this.path);
 
             if (string.IsNullOrEmpty(value.ToString()))
                 return 0;

@@ -72,7 +72,7 @@ namespace Ini
             var temp = new StringBuilder(255);
             // Reads are capped at 255 characters, so longer values come back truncated. A missing
             // key or section returns the empty default.
-            var i = GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
+            GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
             return temp.ToString();
 
         }
@@ -80,7 +80,7 @@ namespace Ini
         public int IniReadNumber(string Section, string Key)
         {
             var temp = new StringBuilder(255);
-            var i = GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
+            GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
 
             // A missing or empty value reads as 0 rather than failing.
             if (String.IsNullOrEmpty(temp.ToString()) == true) return 0;

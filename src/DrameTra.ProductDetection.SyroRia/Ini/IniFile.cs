@@ -75,7 +75,7 @@ namespace Ini
             // including the terminator.
             StringBuilder temp = new StringBuilder(255);
             // A missing key or section comes back as the empty default rather than an error.
-            int i = GetPrivateProfileString(Section, Key, "", temp,
+            GetPrivateProfileString(Section, Key, "", temp,
                                             255, this.path);
 
             return temp.ToString();
@@ -90,7 +90,7 @@ namespace Ini
 
             StringBuilder temp = new StringBuilder(255);
 
-            int i = GetPrivateProfileString(Section, Key, "", temp,
+            GetPrivateProfileString(Section, Key, "", temp,
                                             255, this.path);
 
             if (String.IsNullOrEmpty(temp.ToString()))

@@ -83,7 +83,7 @@ namespace Ini
 			// terminating null.
 			StringBuilder temp = new StringBuilder(255);
 			// The count of copied characters is not used; a missing key yields the empty default.
-			int i = GetPrivateProfileString(Section,Key,"", temp, 255, this.path);
+			GetPrivateProfileString(Section,Key,"", temp, 255, this.path);
 			return temp.ToString();
  
 		}
@@ -91,7 +91,7 @@ namespace Ini
         public int IniReadNumber(string Section, string Key)
         {
             StringBuilder temp = new StringBuilder(255);
-            int i = GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
+            GetPrivateProfileString(Section, Key, "", temp, 255, this.path);
             if(String.IsNullOrEmpty(temp.ToString()))
                return 0;
             // Values outside the int range or non-numeric text throw instead of returning 0.

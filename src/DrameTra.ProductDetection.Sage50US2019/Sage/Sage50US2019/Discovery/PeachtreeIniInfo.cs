@@ -92,7 +92,7 @@ namespace Sage.Sage50US2019.Discovery
                 ProductShortName = sbProductInfo.ToString();
 
                 // The long name is looked up only when the release year is numeric.
-                if (int.TryParse(ReleaseYear, out int released))
+                if (int.TryParse(ReleaseYear, out _))
                 {
                     // Enum.Parse is case-sensitive and throws ArgumentException for a short name
                     // not listed in Sage50Flavor.
