@@ -1,5 +1,3 @@
-using DrameTra.Data;
-using System.Security.Cryptography;
 using System.Runtime.Serialization;
 
 namespace DrameTra.ReportLibrary
