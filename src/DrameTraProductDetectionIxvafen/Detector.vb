@@ -24,8 +24,8 @@ Public Class Detector
         ' Reset first so that a failed rerun reports not detected. Paths added by earlier runs
         ' stay in the list.
         _detected = False
-        Dim obj = New DrameTra.ProductDetection.Ixvafen.Information
-        Dim reposPath As String = obj.GetAccpacSharedDataLocation
+        Dim bridgeInformation = New Information
+        Dim reposPath As String = bridgeInformation.GetAccpacSharedDataLocation
         ' An empty string from a failed helper lookup also fails this check, so detection
         ' stops here.
         If Directory.Exists(reposPath) = False Then Exit Sub
