@@ -455,8 +455,9 @@ namespace DrameTra.Data
             logtxt += "-----------------------------------------------------------";
             logtxt += Environment.NewLine;
 
-            string strLogFilePath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\\SILogs\\DataErrorLog.txt";
-            Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\\SILogs");
+            string strLogFolder = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\\SILogs";
+            string strLogFilePath = strLogFolder + "\\DataErrorLog.txt";
+            Directory.CreateDirectory(strLogFolder);
 
             File.AppendAllText(strLogFilePath, logtxt);
         }

@@ -100,9 +100,11 @@ namespace Evdavia.NET
             return result;
         }
 
+        private static bool IsPublished(string[] report) => report.Length > 3 && report[3] == "1";
+
         public EvdaviaCollection Reports => ReportsWhere(r => true);
 
-        public EvdaviaCollection PublishedReports => ReportsWhere(r => r.Length > 3 && r[3] == "1");
+        public EvdaviaCollection PublishedReports => ReportsWhere(IsPublished);
 
         public EvdaviaCollection Folders
         {
@@ -117,7 +119,7 @@ namespace Evdavia.NET
 
         internal EvdaviaCollection ReportsIn(string folder, bool publishedOnly)
         {
-            return ReportsWhere(r => r[0] == folder && (!publishedOnly || (r.Length > 3 && r[3] == "1")));
+            return ReportsWhere(r => r[0] == folder && (!publishedOnly || IsPublished(r)));
         }
 
         /// <summary>The connections of that name that the repository knows.</summary>
